@@ -1107,10 +1107,11 @@ Public Class Geo
 
                 ' s is reused as the fraction r / l of the segment. Example: LP1 = (0,0,0),
                 ' LP2 = (10,0,0), P0 = (4,3,0) give l = 10, r = 4, a distance of √(25 - 16) =
-                ' 3, a fraction of 0.4 and the nearest point (4,0).
+                ' 3, a fraction of 0.4 and the nearest point (4,0,0).
                 s = System.Math.Sqrt(r ^ 2 / ((LP2.X - LP1.X) ^ 2 + (LP2.Y - LP1.Y) ^ 2 + (LP2.Z - LP1.Z) ^ 2))
                 Margin_Point.X = (LP2.X - LP1.X) * s + LP1.X
                 Margin_Point.Y = (LP2.Y - LP1.Y) * s + LP1.Y
+                Margin_Point.Z = (LP2.Z - LP1.Z) * s + LP1.Z
         End Select
 
     End Function
