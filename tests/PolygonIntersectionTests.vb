@@ -13,4 +13,15 @@ Public Class PolygonIntersectionTests
         Assert.Equal(New HashSet(Of PointF) From {New PointF(5, 5), New PointF(10, 5), New PointF(10, 10), New PointF(5, 10)}, corners)
     End Sub
 
+    <Fact>
+    Public Sub ApartOrContainedOutlines()
+        Assert.Equal(0.0, PolygonIntersection.GetPolygonIntersectionArea(Square(0, 0, 10), Square(20, 0, 10)))
+        Assert.Null(PolygonIntersection.GetIntersectionPolygon(Square(0, 0, 10), Square(20, 0, 10)))
+        ' A square wholly inside the other, given clockwise, is the overlap itself.
+        Dim inner As List(Of PointF) = Square(2, 2, 3)
+        inner.Reverse()
+        Assert.Equal(9.0, PolygonIntersection.GetPolygonIntersectionArea(Square(0, 0, 10), inner), 3)
+        Assert.Equal(9.0, PolygonIntersection.GetPolygonIntersectionArea(Square(2, 2, 3), Square(0, 0, 10)), 3)
+    End Sub
+
 End Class

@@ -34,4 +34,20 @@ Public Class TransformationTests
         AssertVector(1, 3, v)
     End Sub
 
+    <Fact>
+    Public Sub MirrorsAcrossTheAxesWithoutATransformation()
+        Dim p As New PointD(1, 2)
+        Geo.Mirror(p, New PointD(0, 5), 0)
+        AssertPoint(1, 8, p)
+        p = New PointD(1, 2)
+        Geo.Mirror(p, New PointD(3, 0), 90)
+        AssertPoint(5, 2, p)
+        Dim v As New Vector2D(1, 2)
+        VectorGeo.Mirror(v, New PointD(0, 5), 0)
+        AssertVector(1, 8, v)
+        v = New Vector2D(1, 2)
+        VectorGeo.Mirror(v, New PointD(3, 0), 90)
+        AssertVector(5, 2, v)
+    End Sub
+
 End Class
