@@ -45,10 +45,12 @@ Namespace Zoom
         ''' Applies the whole transformation to the point in place.
         ''' </summary>
         Public Sub SetPoint(ByRef x As Double, ByRef y As Double, ByRef z As Double)
-            Dim p() As Double = {x, y, z}
-            x = m_Matrix(0, 0) * p(0) + m_Matrix(0, 1) * p(1) + m_Matrix(0, 2) * p(2) + m_Matrix(0, 3)
-            y = m_Matrix(1, 0) * p(0) + m_Matrix(1, 1) * p(1) + m_Matrix(1, 2) * p(2) + m_Matrix(1, 3)
-            z = m_Matrix(2, 0) * p(0) + m_Matrix(2, 1) * p(1) + m_Matrix(2, 2) * p(2) + m_Matrix(2, 3)
+            Dim oldX As Double = x
+            Dim oldY As Double = y
+            Dim oldZ As Double = z
+            x = m_Matrix(0, 0) * oldX + m_Matrix(0, 1) * oldY + m_Matrix(0, 2) * oldZ + m_Matrix(0, 3)
+            y = m_Matrix(1, 0) * oldX + m_Matrix(1, 1) * oldY + m_Matrix(1, 2) * oldZ + m_Matrix(1, 3)
+            z = m_Matrix(2, 0) * oldX + m_Matrix(2, 1) * oldY + m_Matrix(2, 2) * oldZ + m_Matrix(2, 3)
         End Sub
 
         ''' <summary>
