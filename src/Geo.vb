@@ -376,6 +376,8 @@ Public Class Geo
             ' Strecke 2: Line_2 X=X_3+S(X_4-X_3) Y=Y_3+S(Y_4-Y_3)
             Dividend = Y12dY11 * (X11 - X21) - X12dX11 * (Y11 - Y21)
             Divisor = X12dX11 * (Y12 - Y11) - Y12dY11 * (X12 - X11)
+            ' Parallel lines give a divisor of 0, which Double division does not throw on.
+            If Divisor = 0 Then Return False
             R = Dividend / Divisor
             '       X_(1,2)=x_1+R(x_2-x_1)
             '       X_(1,2)=x_3+S(x_4-x_3)
@@ -650,6 +652,7 @@ Public Class Geo
         Dim i As Integer
 
         Dim maxX As Double
+        Dim tmp As PointD
 
         If points.Count < 3 Then
             Return False ' Fläche wird als ungültig für die Berechnung betrachtet
@@ -682,14 +685,16 @@ Public Class Geo
         ' dem Punkt nach "ausserhalb(rechts)" überqueren
         For i = 0 To max - 1
             ' Edges parallel to the ray give a CutLines divisor of at most 0.0001 and are
-            ' never counted. Every other crossing found is counted, including one at a vertex,
-            ' which both edges meeting there report.
-            If Not CutLines(point.X, point.Y, maxX, point.Y, points(i).X, points(i).Y, points(i + 1).X, points(i + 1).Y, True, True) Is Nothing Then
+            ' never counted. A crossing within 0.001 of an edge's second point is not counted
+            ' for that edge, as in the overloads with the margin flag.
+            tmp = CutLines(point.X, point.Y, maxX, point.Y, points(i).X, points(i).Y, points(i + 1).X, points(i + 1).Y, True, True)
+            If Not tmp Is Nothing AndAlso Geo.Distance(points(i + 1), tmp) > 0.001 Then
                 antal += 1
             End If
 
         Next i
-        If Not CutLines(point.X, point.Y, maxX, point.Y, points(0).X, points(0).Y, points(max).X, points(max).Y, True, True) Is Nothing Then
+        tmp = CutLines(point.X, point.Y, maxX, point.Y, points(0).X, points(0).Y, points(max).X, points(max).Y, True, True)
+        If Not tmp Is Nothing AndAlso Geo.Distance(points(max), tmp) > 0.001 Then
             antal += 1
         End If
 
@@ -846,7 +851,7 @@ Public Class Geo
     End Function
     ''' <summary>
     ''' The PointF version has no margin flag. Points within 0.01 of an edge always count as
-    ''' inside, and a ray through a vertex is counted by both edges meeting there.
+    ''' inside, and a ray through a vertex is counted once, as in the PointD overloads.
     ''' </summary>
     Public Shared Function PointInPolygon(ByVal points() As System.Drawing.PointF, _
                                           ByVal point As System.Drawing.PointF) As Boolean
@@ -854,6 +859,7 @@ Public Class Geo
         Dim max As Integer = points.Length - 1
         Dim i As Integer
         Dim maxX As Double
+        Dim tmp As PointD
 
         If points.Length < 3 Then
             Return False ' Fläche wird als ungültig für die Berechnung betrachtet
@@ -885,12 +891,14 @@ Public Class Geo
         ' Feststellen wieviele gleichlaufende Kanten die Linie von
         ' dem Punkt nach "ausserhalb(rechts)" überqueren
         For i = 0 To max - 1
-            If Not CutLines(point.X, point.Y, maxX, point.Y, points(i).X, points(i).Y, points(i + 1).X, points(i + 1).Y, True, True) Is Nothing Then
+            tmp = CutLines(point.X, point.Y, maxX, point.Y, points(i).X, points(i).Y, points(i + 1).X, points(i + 1).Y, True, True)
+            If Not tmp Is Nothing AndAlso Geo.Distance(points(i + 1).X, points(i + 1).Y, tmp.X, tmp.Y) > 0.001 Then
                 antal += 1
             End If
 
         Next i
-        If Not CutLines(point.X, point.Y, maxX, point.Y, points(0).X, points(0).Y, points(max).X, points(max).Y, True, True) Is Nothing Then
+        tmp = CutLines(point.X, point.Y, maxX, point.Y, points(0).X, points(0).Y, points(max).X, points(max).Y, True, True)
+        If Not tmp Is Nothing AndAlso Geo.Distance(points(max).X, points(max).Y, tmp.X, tmp.Y) > 0.001 Then
             antal += 1
         End If
 

@@ -23,6 +23,7 @@ Public Class PolygonIntersection
                 If poly.isAreaPositiv Then
                     listIntersection.Reverse()
                 End If
+                poly.Dispose()
                 Return Geo.GetPolygonArea(listIntersection)
             End If
         End If
@@ -44,6 +45,7 @@ Public Class PolygonIntersection
                 If poly.isAreaPositiv Then
                     listIntersection.Reverse()
                 End If
+                poly.Dispose()
                 Return listIntersection
             End If
         End If
@@ -141,8 +143,7 @@ Friend Class cIntersectionLayers
         Dim P0 As System.Drawing.PointF = Nothing, P1 As System.Drawing.PointF, Pu As New System.Drawing.PointF
         Dim p2 As System.Drawing.PointF = Nothing, p3 As System.Drawing.PointF
         Dim path As Drawing2D.GraphicsPath
-        ' The inside test uses coordinates truncated to integers, so (2.7, 3.9) is tested as (2,
-        ' 3). The outline test uses the exact floats in path.
+        ' The inside test and the outline test both use the exact floats.
         Dim polyObj As cPolygon = GetPolyObjFromSlabLayer(LayerBaseSlab)
 
         path = locGraphicsPath(LayerBaseSlab)
@@ -201,6 +202,7 @@ Friend Class cIntersectionLayers
             i += 1
         Loop Until i >= LayerFacingSlab.Count
         polyObj.Dispose()
+        path.Dispose()
 
         ' Duplicates are removed by exact PointF equality, keeping the first occurrence. The list
         ' is refilled in place because the property only exposes the existing instance.
@@ -273,6 +275,7 @@ Friend Class cIntersectionLayers
             j += 1
         Loop Until j >= LayerBaseSlab.Count
         polyObj.Dispose()
+        path.Dispose()
         Dim xlistOHP As List(Of cItem) = RemoveDoubleItems(BaseSlabListe)
         BaseSlabListe.Clear()
         For i = 0 To xlistOHP.Count - 1
@@ -426,7 +429,7 @@ Friend Class cIntersectionLayers
         tempClass.Clear()
 
         For i = 0 To Slab.Count - 1
-            tempClass.AddItem(Point.Truncate(Slab(i)))
+            tempClass.AddItem(Slab(i))
         Next
         Return tempClass
     End Function
@@ -501,7 +504,10 @@ Friend Class cIntersectionLayers
     ''' </summary>
     Private Shared Function IsPointOnOuterPath(ByVal Pu As System.Drawing.PointF, ByVal path As Drawing2D.GraphicsPath) As Boolean
 
-        Dim foundP As Boolean = path.IsOutlineVisible(Pu, New System.Drawing.Pen(Color.Transparent, 1.0!))
+        Dim foundP As Boolean
+        Using outlinePen As New System.Drawing.Pen(Color.Transparent, 1.0!)
+            foundP = path.IsOutlineVisible(Pu, outlinePen)
+        End Using
         Return foundP
     End Function
 

@@ -107,9 +107,9 @@ Friend Class cPolygon
             A = A + Ai
         Next i
         _Area = A / 2.0
-        ' This line only ever sets the flag, so a later positive result leaves it set. The
-        ' constructor sets both flags itself.
-        If _Area < 0.0 Then _AreaNegativ = True
+        ' Both flags follow the latest result. The constructor sets both flags itself.
+        _AreaNegativ = _Area < 0.0
+        _AreaPositiv = _Area > 0.0
 
         Return (A / 2.0)
     End Function
@@ -401,11 +401,11 @@ Friend Class PolygonHelper
         Dim d2 As Double = Direction(l2p1, l2p2, l1p2)
         Dim d3 As Double = Direction(l1p1, l1p2, l2p1)
         Dim d4 As Double = Direction(l1p1, l1p2, l2p2)
-        ' True when the endpoints of either segment lie strictly on opposite sides of the line
+        ' True when the endpoints of each segment lie strictly on opposite sides of the line
         ' through the other. A zero direction, meaning an endpoint on the other line, never
         ' counts.
-        If ((d1 > 0 And d2 < 0) Or (d1 < 0 And d2 > 0) Or
-            (d3 > 0 And d4 < 0) Or (d3 < 0 And d4 > 0)) Then Return True
+        If ((d1 > 0 And d2 < 0) Or (d1 < 0 And d2 > 0)) And
+            ((d3 > 0 And d4 < 0) Or (d3 < 0 And d4 > 0)) Then Return True
         Return False
     End Function
 End Class

@@ -260,11 +260,11 @@ Public Class Vector2D
     End Function
 
     ''' <summary>
-    ''' Each component must lie within 1e-10. A non-Vector2D argument throws InvalidCastException,
-    ''' and Nothing throws NullReferenceException at comp.X.
+    ''' Each component must lie within 1e-10. Nothing or a non-Vector2D argument gives False.
     ''' </summary>
     Public Overrides Function Equals(ByVal obj As Object) As Boolean
-        Dim comp As Vector2D = CType(obj, Vector2D)
+        Dim comp As Vector2D = TryCast(obj, Vector2D)
+        If comp Is Nothing Then Return False
         Dim epsilon As Double = 0.0000000001
         Return (System.Math.Abs(Me.X - comp.X) < epsilon) And (System.Math.Abs(Me.Y - comp.Y) < epsilon)
     End Function
@@ -514,10 +514,11 @@ Public Class VectorGeo
     ''' <summary>
     ''' Angles are brought into [0, 360). VB Mod keeps the sign of the dividend, so -30 stays -30
     ''' and then becomes 330. When start exceeds end the range wraps through 0: with 300 to 30, 350
-    ''' and 10 pass and 100 does not. Bounds are inclusive. An end of 360 becomes 0, so a 0 to 360
-    ''' range accepts only 0.
+    ''' and 10 pass and 100 does not. Bounds are inclusive. A range of a whole turn or more, such
+    ''' as 0 to 360, holds every angle.
     ''' </summary>
     Public Shared Function CheckAngleBetweenStartAngleEndAngleDEG(ByVal angle As Double, ByVal angleStart As Double, ByVal angleEnd As Double) As Boolean
+        If angleEnd - angleStart >= 360 Then Return True
         angle = angle Mod 360
         angleStart = angleStart Mod 360
         angleEnd = angleEnd Mod 360

@@ -76,6 +76,7 @@ Public Class GeoTests
         Assert.True(Geo.IsCutLines_Vector(0, 0, 4, 4, 0, 4, 4, 0, xs, ys))
         Assert.Equal(2.0, xs, 6)
         Assert.Equal(2.0, ys, 6)
+        Assert.False(Geo.IsCutLines_Vector(0, 0, 4, 0, 0, 1, 4, 1, xs, ys))
     End Sub
 
     <Fact>

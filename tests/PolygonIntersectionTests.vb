@@ -11,6 +11,8 @@ Public Class PolygonIntersectionTests
         Dim overlap As List(Of PointF) = PolygonIntersection.GetIntersectionPolygon(Square(0, 0, 10), Square(5, 5, 10))
         Dim corners As New HashSet(Of PointF)(overlap)
         Assert.Equal(New HashSet(Of PointF) From {New PointF(5, 5), New PointF(10, 5), New PointF(10, 10), New PointF(5, 10)}, corners)
+        ' Fractional corners: the overlap is 0.6 wide and 2 high.
+        Assert.Equal(1.2, PolygonIntersection.GetPolygonIntersectionArea(Square(0, 0, 10.9), Square(10.3, 4, 2)), 3)
     End Sub
 
     <Fact>

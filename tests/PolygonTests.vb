@@ -45,10 +45,12 @@ Public Class PolygonTests
         Assert.False(Geo.PointInPolygon(outline, New PointD(4, 1), False))
         Assert.True(Geo.PointInPolygon(ToPointF(outline).ToArray(), New PointF(4, 1)))
         Assert.True(Geo.PunktInnerhalbPolygon(outline, New PointD(4, 1)))
-        ' A ray through a vertex is counted once by the overloads with the margin flag.
+        ' A ray through a vertex is counted once.
         Dim diamond() As PointD = {New PointD(2, 0), New PointD(4, 2), New PointD(2, 4), New PointD(0, 2)}
         Assert.True(Geo.PointInPolygon(diamond, New PointD(1, 2), True))
         Assert.True(Geo.PointInPolygon(New List(Of PointD)(diamond), New PointD(1, 2), True))
+        Assert.True(Geo.PointInPolygon(New List(Of PointD)(diamond), New PointD(1, 2)))
+        Assert.True(Geo.PointInPolygon(ToPointF(New List(Of PointD)(diamond)).ToArray(), New PointF(1, 2)))
         Assert.True(Geo.PointInPolygon2(diamond, New PointD(1, 2)))
 
         Dim line As New List(Of PointD) From {New PointD(0, 0), New PointD(4, 0)}

@@ -25,6 +25,8 @@ Public Class VectorGeoTests
 
         ' The arc from 90 to 180 degrees holds (-4,3) but not (4,3).
         AssertVector(-4, 3, VectorGeo.IntersectionLineCircle(New Vector2D(0, 0), 5, New Vector2D(-10, 3), New Vector2D(10, 3), 90, 180, False))
+        ' The arc from 0 to 360 degrees is the whole circle.
+        AssertVector(4, 3, VectorGeo.IntersectionLineCircle(New Vector2D(0, 0), 5, New Vector2D(-10, 3), New Vector2D(10, 3), 0, 360, False))
         ' The tangent point is found through the perpendicular from the centre.
         AssertVector(0, 5, VectorGeo.IntersectionLineCircle(New Vector2D(0, 0), 5, New Vector2D(-10, 5), New Vector2D(10, 5), 0, 180, True))
         Assert.True(VectorGeo.CheckAngleBetweenStartAngleEndAngleDEG(350, 300, 30))
