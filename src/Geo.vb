@@ -866,12 +866,12 @@ Public Class Geo
         End If
         For i = 0 To max - 1
 
-            If IsPointOfLine(CDbl(points(i).X), CDbl(points(i).Y), CDbl(points(i + 1).X), CDbl(points(i + 1).Y), CDbl(point.X), CDbl(point.Y)) Then
+            If IsPointOfLine(points(i).X, points(i).Y, points(i + 1).X, points(i + 1).Y, point.X, point.Y) Then
                 Return True
             End If
         Next i
 
-        If IsPointOfLine(CDbl(points(max).X), CDbl(points(max).Y), CDbl(points(0).X), CDbl(points(0).Y), CDbl(point.X), CDbl(point.Y)) Then
+        If IsPointOfLine(points(max).X, points(max).Y, points(0).X, points(0).Y, point.X, point.Y) Then
             Return True
         End If
 
@@ -1148,10 +1148,10 @@ Public Class Geo
         ' The closing edge from the last point to the first is added before the loop, so the
         ' sum covers the whole outline. Example: a square around the point contributes four
         ' quarter turns, 2π in total.
-        angle = GetAngle(CDbl(points(points.Count - 1).X), CDbl(points(points.Count - 1).Y), CDbl(point.X), CDbl(point.Y), CDbl(points(0).X), CDbl(points(0).Y))
+        angle = GetAngle(points(points.Count - 1).X, points(points.Count - 1).Y, point.X, point.Y, points(0).X, points(0).Y)
 
         For i = 0 To points.Count - 2
-            angle += GetAngle(CDbl(points(i).X), CDbl(points(i).Y), CDbl(point.X), CDbl(point.Y), CDbl(points(i + 1).X), CDbl(points(i + 1).Y))
+            angle += GetAngle(points(i).X, points(i).Y, point.X, point.Y, points(i + 1).X, points(i + 1).Y)
         Next
 
         Return System.Math.Abs(angle) > tol
@@ -1164,15 +1164,15 @@ Public Class Geo
         Dim i As Integer
 
         For i = 0 To points.Count - 1
-            If IsPointOfLine(points(i).X, points(i).Y, points((i + 1) Mod points.Count).X, CDbl(points((i + 1) Mod points.Count).Y), CDbl(point.X), CDbl(point.Y), 0.00001) Then
+            If IsPointOfLine(points(i).X, points(i).Y, points((i + 1) Mod points.Count).X, points((i + 1) Mod points.Count).Y, point.X, point.Y, 0.00001) Then
                 Return True
             End If
         Next
 
-        angle = GetAngle(points(points.Count - 1).X, points(points.Count - 1).Y, CDbl(point.X), CDbl(point.Y), points(0).X, points(0).Y)
+        angle = GetAngle(points(points.Count - 1).X, points(points.Count - 1).Y, point.X, point.Y, points(0).X, points(0).Y)
 
         For i = 0 To points.Count - 2
-            angle += GetAngle(points(i).X, points(i).Y, CDbl(point.X), CDbl(point.Y), CDbl(points(i + 1).X), CDbl(points(i + 1).Y))
+            angle += GetAngle(points(i).X, points(i).Y, point.X, point.Y, points(i + 1).X, points(i + 1).Y)
         Next
 
         Return System.Math.Abs(angle) > tol

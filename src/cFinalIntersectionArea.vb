@@ -530,7 +530,7 @@ Friend Class cIntersectionLayers
         Dim locPointListe(Punkte.Count - 1) As PointF
         Dim Path As New Drawing2D.GraphicsPath
         For i = 0 To Punkte.Count - 1
-            locPointListe(i) = CType(Punkte(i), PointF)
+            locPointListe(i) = Punkte(i)
         Next
         Path.StartFigure()
         Path.AddPolygon(locPointListe)

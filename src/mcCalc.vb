@@ -253,7 +253,7 @@ Friend Class cPolygon
         Return ((dx1 * dy2 - dy1 * dx2))
     End Function
     Private Function atan2d(ByVal dx As Double, ByVal dy As Double) As Double
-        Return CDbl(System.Math.Atan2(dx, (dy / System.Math.Atan(1))))
+        Return System.Math.Atan2(dx, dy / System.Math.Atan(1))
     End Function
     ' IDisposable
     Protected Overridable Sub Dispose(ByVal disposing As Boolean)

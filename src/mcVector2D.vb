@@ -67,7 +67,7 @@ Friend Class StraightLine
     ''' This is the perpendicular distance, because Normal is unit length.
     ''' </summary>
     Public Function Distance(ByVal point As Vector2D) As Double
-        Dim dist As Double = CDbl(System.Math.Abs((Direction.Normal() * (point - Anchor))))
+        Dim dist As Double = System.Math.Abs(Direction.Normal() * (point - Anchor))
         Return dist
     End Function
 
@@ -366,29 +366,29 @@ Public Class VectorGeo
     ''' shorter than 1e-4 return Nothing.
     ''' </summary>
     Public Shared Function GetPlumbPointOnLine(ByVal lP1 As Vector2D, ByVal lP2 As Vector2D, ByVal P As Vector2D) As Vector2D
-        Dim k As Double = CDbl(System.Math.Sqrt(
+        Dim k As Double = System.Math.Sqrt(
             System.Math.Pow(lP2.X - lP1.X, 2) +
-            System.Math.Pow(lP2.Y - lP1.Y, 2)))
+            System.Math.Pow(lP2.Y - lP1.Y, 2))
         If k < 0.0001 Then
             'these points your locating from is the same point
             Return Nothing
         End If
-        Dim u As Double = CDbl((((lP2.X - lP1.X) * (P.X - lP1.X)) + (((lP2.Y - lP1.Y) * (P.Y - lP1.Y))))) / k
-        Dim r As Double = CDbl(System.Math.Sqrt(System.Math.Pow(u, 2) / (System.Math.Pow(lP2.X - lP1.X, 2) + System.Math.Pow(lP2.Y - lP1.Y, 2))))
+        Dim u As Double = ((lP2.X - lP1.X) * (P.X - lP1.X) + (lP2.Y - lP1.Y) * (P.Y - lP1.Y)) / k
+        Dim r As Double = System.Math.Sqrt(System.Math.Pow(u, 2) / (System.Math.Pow(lP2.X - lP1.X, 2) + System.Math.Pow(lP2.Y - lP1.Y, 2)))
         If u < 0 Then r = -r
         Return New Vector2D(((lP2.X - lP1.X) * r) + lP1.X, ((lP2.Y - lP1.Y) * r) + lP1.Y)
     End Function
 
     Public Shared Function GetPlumbPointOnSection(ByVal lP1 As Vector2D, ByVal lP2 As Vector2D, ByVal P As Vector2D) As Vector2D
-        Dim k As Double = CDbl(System.Math.Sqrt(
+        Dim k As Double = System.Math.Sqrt(
             System.Math.Pow(lP2.X - lP1.X, 2) +
-            System.Math.Pow(lP2.Y - lP1.Y, 2)))
+            System.Math.Pow(lP2.Y - lP1.Y, 2))
         If k < 0.0001 Then
             'these points your locating from is the same point
             Return Nothing
         End If
-        Dim u As Double = CDbl((((lP2.X - lP1.X) * (P.X - lP1.X)) + (((lP2.Y - lP1.Y) * (P.Y - lP1.Y))))) / k
-        Dim r As Double = CDbl(System.Math.Sqrt(System.Math.Pow(u, 2) / (System.Math.Pow(lP2.X - lP1.X, 2) + System.Math.Pow(lP2.Y - lP1.Y, 2))))
+        Dim u As Double = ((lP2.X - lP1.X) * (P.X - lP1.X) + (lP2.Y - lP1.Y) * (P.Y - lP1.Y)) / k
+        Dim r As Double = System.Math.Sqrt(System.Math.Pow(u, 2) / (System.Math.Pow(lP2.X - lP1.X, 2) + System.Math.Pow(lP2.Y - lP1.Y, 2)))
         If u < 0 Then r = -r
         ' u is a length along the segment, so 0 ≤ u ≤ k keeps only feet on the segment, endpoints
         ' included.
@@ -592,7 +592,7 @@ Public Class VectorGeo
         Dim pThreshold As Double
         ' Normal is a unit vector, so this is the perpendicular distance from the center to the
         ' line.
-        Dim distToCenter As Double = CDbl(System.Math.Abs(direction.Normal() * (circle.Center - achorPoint)))
+        Dim distToCenter As Double = System.Math.Abs(direction.Normal() * (circle.Center - achorPoint))
         pThreshold = 0.00001
         If distToCenter - pThreshold > circle.Radius Then
             Return False
@@ -619,9 +619,9 @@ Public Class VectorGeo
             ' Center|² = r². Example: center (0,0), r = 5, anchor (-10,3), direction (1,0) give p
             ' = -20 and q = 84. The root term is √16 = 4, so λ1 = 14 gives (4,3) and λ2 = 6 gives
             ' (-4,3).
-            root = CDbl(-pp / 2 + System.Math.Sqrt(pp * pp / 4 - qq))
+            root = -pp / 2 + System.Math.Sqrt(pp * pp / 4 - qq)
             lambda1 = root
-            root = CDbl(-pp / 2 - System.Math.Sqrt(pp * pp / 4 - qq))
+            root = -pp / 2 - System.Math.Sqrt(pp * pp / 4 - qq)
             lambda2 = root
 
             cut1 = line.VPoint(lambda1)
