@@ -458,9 +458,7 @@ Public Class Geo
         Dim o As Double
         Dim a As Double
         Dim b As Double
-        Dim tmp As Double
         Try
-            tmp = Distancetolerance
             a = Distance(lX1, lY1, lX2, lY2)
             m = Distance(lX1, lY1, Px, Py)
             o = Distance(lX2, lY2, Px, Py)
@@ -478,7 +476,7 @@ Public Class Geo
             ' is treated as distance 0.
             If m ^ 2 - n ^ 2 < 0 Then Return True
             b = System.Math.Sqrt(m ^ 2 - n ^ 2)
-            If b < tmp Then
+            If b < Distancetolerance Then
                 Return True
             Else
                 Return False
@@ -586,10 +584,8 @@ Public Class Geo
 #Region "Mittelpunktberechnung"
 
     Public Shared Function MidPoint(ByVal p1 As System.Drawing.PointF, ByVal p2 As System.Drawing.PointF) As System.Drawing.PointF
-        Dim p As System.Drawing.PointF
-        p = New System.Drawing.PointF(p1.X + 0.5 * (p2.X - p1.X), _
-                                      p1.Y + 0.5 * (p2.Y - p1.Y))
-        Return p
+        Return New System.Drawing.PointF(p1.X + 0.5 * (p2.X - p1.X), _
+                                         p1.Y + 0.5 * (p2.Y - p1.Y))
     End Function
     Public Shared Function MidPoint(ByVal p1 As PointD, ByVal p2 As PointD) As PointD
         Return New PointD(p1.X + 0.5 * (p2.X - p1.X), _
@@ -1407,15 +1403,13 @@ Public Class Geo
     ''' points into both caller lists.
     ''' </summary>
     Public Shared Function PolygonUnitedSub(ByVal poly1 As System.Collections.Generic.List(Of PointD), ByVal poly2 As System.Collections.Generic.List(Of PointD)) As System.Collections.Generic.List(Of PointD)
-        Dim ret As System.Collections.Generic.List(Of PointD) = PolygonUnited(poly1, poly2, False)
-        Return ret
+        Return PolygonUnited(poly1, poly2, False)
     End Function
     ''' <summary>
     ''' Union mode of PolygonUnited, with the same changes to the caller's lists.
     ''' </summary>
     Public Shared Function PolygonUnited(ByVal poly1 As System.Collections.Generic.List(Of PointD), ByVal poly2 As System.Collections.Generic.List(Of PointD)) As System.Collections.Generic.List(Of PointD)
-        Dim ret As System.Collections.Generic.List(Of PointD) = PolygonUnited(poly1, poly2, True)
-        Return ret
+        Return PolygonUnited(poly1, poly2, True)
     End Function
     ''' <summary>
     ''' Reverses the caller's list in place; each step moves the current last element to

@@ -140,7 +140,7 @@ Friend Class cIntersectionLayers
     ''' </summary>
     Private Sub FirstScanNew()
 
-        Dim P0 As System.Drawing.PointF = Nothing, P1 As System.Drawing.PointF, Pu As New System.Drawing.PointF
+        Dim P0 As System.Drawing.PointF = Nothing, P1 As System.Drawing.PointF
         Dim p2 As System.Drawing.PointF = Nothing, p3 As System.Drawing.PointF
         Dim path As Drawing2D.GraphicsPath
         ' The inside test and the outline test both use the exact floats.
@@ -220,7 +220,7 @@ Friend Class cIntersectionLayers
     ''' </summary>
     Private Sub SecondScanNew()
 
-        Dim P0 As System.Drawing.PointF = Nothing, P1 As System.Drawing.PointF, Pu As New System.Drawing.PointF
+        Dim P0 As System.Drawing.PointF = Nothing, P1 As System.Drawing.PointF
         Dim p2 As System.Drawing.PointF = Nothing, p3 As System.Drawing.PointF
         Dim path As Drawing2D.GraphicsPath
         Dim polyObj As cPolygon = GetPolyObjFromSlabLayer(LayerFacingSlab)
@@ -438,9 +438,7 @@ Friend Class cIntersectionLayers
 
         Dim a As Double = System.Math.Abs(p0.X - p1.X)
         Dim b As Double = System.Math.Abs(p0.Y - p1.Y)
-        Dim c As Double
-        c = System.Math.Sqrt(System.Math.Pow(a, 2) + System.Math.Pow(b, 2))
-        Return CSng(c)
+        Return CSng(System.Math.Sqrt(System.Math.Pow(a, 2) + System.Math.Pow(b, 2)))
 
     End Function
 
@@ -517,8 +515,7 @@ Friend Class cIntersectionLayers
     Private Shared Function IsNextPointOnThisPathValide(ByVal P0 As PointF, ByVal P1 As PointF, ByVal Poly As cPolygon) As Boolean
 
         Dim p As New PointF((P0.X + P1.X) / 2, (P0.Y + P1.Y) / 2)
-        Dim isValide As Boolean = Poly.IsPointInsidePolygon(p.X, p.Y)
-        Return isValide
+        Return Poly.IsPointInsidePolygon(p.X, p.Y)
 
     End Function
 

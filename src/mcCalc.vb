@@ -374,13 +374,11 @@ Friend Class PolygonHelper
     ''' Returns the difference vector p2 - p1, not a length.
     ''' </summary>
     Public Shared Function DistanzOf2PointsF(ByVal p1 As PointF, ByVal p2 As PointF) As PointF
-        Dim p As New PointF(p2.X - p1.X, p2.Y - p1.Y)
-        Return p
+        Return New PointF(p2.X - p1.X, p2.Y - p1.Y)
     End Function
 
     Public Shared Function DistanzOf2Points(ByVal p1 As Point, ByVal p2 As Point) As Point
-        Dim p As New Point(p2.X - p1.X, p2.Y - p1.Y)
-        Return p
+        Return New Point(p2.X - p1.X, p2.Y - p1.Y)
     End Function
     Public Shared Function Kreuzung(ByVal p1 As PointF, ByVal p2 As PointF) As Double
         ' Bestimmt das Kreuzprodukt p1 x p2.

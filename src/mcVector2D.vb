@@ -67,8 +67,7 @@ Friend Class StraightLine
     ''' This is the perpendicular distance, because Normal is unit length.
     ''' </summary>
     Public Function Distance(ByVal point As Vector2D) As Double
-        Dim dist As Double = System.Math.Abs(Direction.Normal() * (point - Anchor))
-        Return dist
+        Return System.Math.Abs(Direction.Normal() * (point - Anchor))
     End Function
 
     Public Sub Translate(ByVal delta As Vector2D)
@@ -392,12 +391,11 @@ Public Class VectorGeo
         If u < 0 Then r = -r
         ' u is a length along the segment, so 0 ≤ u ≤ k keeps only feet on the segment, endpoints
         ' included.
-        Dim s As Double = u
-        If s < 0 Then
+        If u < 0 Then
             'The point has no plumb point on the straigth
             Return Nothing
         End If
-        If s > k Then
+        If u > k Then
             'The point has no plumb point on the straigth
             Return Nothing
         End If
@@ -431,7 +429,6 @@ Public Class VectorGeo
                                               directtion1.Y, -(directtion2.Y), startPoint2.Y - startPoint1.Y)
         If solver2D.SolutionStatus = EquationSolver2D.Status.solvable Then
             Dim lambda As Double = solver2D.X
-            Dim mu As Double = solver2D.Y
             Return startPoint1 + lambda * directtion1
 
         End If
@@ -505,7 +502,6 @@ Public Class VectorGeo
 
         If solver2D.SolutionStatus = EquationSolver2D.Status.solvable Then
             Dim lambda As Double = solver2D.X
-            Dim mu As Double = solver2D.Y
             Return g1.VPoint(lambda)
         End If
         Return Nothing
@@ -607,7 +603,7 @@ Public Class VectorGeo
                 Return False
             End If
         Else
-            Dim bb, ll, cc, pp, qq, root As Double
+            Dim bb, ll, cc, pp, qq As Double
             ll = line.Direction.X * line.Direction.X + line.Direction.Y * line.Direction.Y
             bb = line.Anchor.X - circle.Center.X
             cc = line.Anchor.Y - circle.Center.Y
@@ -619,10 +615,8 @@ Public Class VectorGeo
             ' Center|² = r². Example: center (0,0), r = 5, anchor (-10,3), direction (1,0) give p
             ' = -20 and q = 84. The root term is √16 = 4, so λ1 = 14 gives (4,3) and λ2 = 6 gives
             ' (-4,3).
-            root = -pp / 2 + System.Math.Sqrt(pp * pp / 4 - qq)
-            lambda1 = root
-            root = -pp / 2 - System.Math.Sqrt(pp * pp / 4 - qq)
-            lambda2 = root
+            lambda1 = -pp / 2 + System.Math.Sqrt(pp * pp / 4 - qq)
+            lambda2 = -pp / 2 - System.Math.Sqrt(pp * pp / 4 - qq)
 
             cut1 = line.VPoint(lambda1)
             cut2 = line.VPoint(lambda2)
