@@ -310,19 +310,19 @@ Public Class Geo
         Dim Y_S As Double
         Try
             ' Divisor und Dividend bestimmen
-            Dim X12dX11 As Double
-            Dim Y12dY11 As Double
-            X12dX11 = X22 - X21
-            Y12dY11 = Y22 - Y21
+            Dim X22dX21 As Double
+            Dim Y22dY21 As Double
+            X22dX21 = X22 - X21
+            Y22dY21 = Y22 - Y21
             ' Strecke 1: Line_1 X=X_1+R(X_2-X_1) Y=Y_1+R(Y_2-Y_1)
             ' Strecke 2: Line_2 X=X_3+S(X_4-X_3) Y=Y_3+S(Y_4-Y_3)
-            Divisor = X12dX11 * (Y12 - Y11) - Y12dY11 * (X12 - X11)
+            Divisor = X22dX21 * (Y12 - Y11) - Y22dY21 * (X12 - X11)
             ' The threshold is absolute, so it scales with the segment lengths. For two
             ' segments of length 0.01 the cross product is at most 0.0001, so they are always
             ' treated as parallel.
             If System.Math.Abs(Divisor) > 0.0001 Then ' Ist eine gemeinsame Punktmenge möglich?
                 ' Anzahl der Schnittpunkte möglich
-                Dividend = Y12dY11 * (X11 - X21) - X12dX11 * (Y11 - Y21)
+                Dividend = Y22dY21 * (X11 - X21) - X22dX21 * (Y11 - Y21)
                 R = Dividend / Divisor
                 '       X_(1,2)=x_1+R(x_2-x_1)
                 '       X_(1,2)=x_3+S(x_4-x_3)
@@ -368,14 +368,14 @@ Public Class Geo
         Dim R As Double
         Try
             ' Divisor und Dividend bestimmen
-            Dim X12dX11 As Double
-            Dim Y12dY11 As Double
-            X12dX11 = X22 - X21
-            Y12dY11 = Y22 - Y21
+            Dim X22dX21 As Double
+            Dim Y22dY21 As Double
+            X22dX21 = X22 - X21
+            Y22dY21 = Y22 - Y21
             ' Strecke 1: Line_1 X=X_1+R(X_2-X_1) Y=Y_1+R(Y_2-Y_1)
             ' Strecke 2: Line_2 X=X_3+S(X_4-X_3) Y=Y_3+S(Y_4-Y_3)
-            Dividend = Y12dY11 * (X11 - X21) - X12dX11 * (Y11 - Y21)
-            Divisor = X12dX11 * (Y12 - Y11) - Y12dY11 * (X12 - X11)
+            Dividend = Y22dY21 * (X11 - X21) - X22dX21 * (Y11 - Y21)
+            Divisor = X22dX21 * (Y12 - Y11) - Y22dY21 * (X12 - X11)
             ' Parallel lines give a divisor of 0, which Double division does not throw on.
             If Divisor = 0 Then Return False
             R = Dividend / Divisor
@@ -552,29 +552,29 @@ Public Class Geo
         ' True only when p lies on the ray from basePoint through directionPoint, strictly
         ' beyond basePoint, within 0.0001 on each axis. p equal to basePoint, p behind
         ' basePoint, or basePoint equal to directionPoint all give False.
-        Dim settingget1 As Double = 0
-        Dim settingget2 As Double = 0
-        Dim settingget3 As Double = 0
-        Dim var As Double = 0
+        Dim factorX As Double = 0
+        Dim factorY As Double = 0
+        Dim factorZ As Double = 0
+        Dim factor As Double = 0
         Dim err As Double = 0.00001
 
-        If System.Math.Abs(directionPoint.X - basePoint.X) > err Then settingget1 = (p.X - basePoint.X) / (directionPoint.X - basePoint.X)
-        If System.Math.Abs(directionPoint.Y - basePoint.Y) > err Then settingget2 = (p.Y - basePoint.Y) / (directionPoint.Y - basePoint.Y)
-        If System.Math.Abs(directionPoint.Z - basePoint.Z) > err Then settingget3 = (p.Z - basePoint.Z) / (directionPoint.Z - basePoint.Z)
+        If System.Math.Abs(directionPoint.X - basePoint.X) > err Then factorX = (p.X - basePoint.X) / (directionPoint.X - basePoint.X)
+        If System.Math.Abs(directionPoint.Y - basePoint.Y) > err Then factorY = (p.Y - basePoint.Y) / (directionPoint.Y - basePoint.Y)
+        If System.Math.Abs(directionPoint.Z - basePoint.Z) > err Then factorZ = (p.Z - basePoint.Z) / (directionPoint.Z - basePoint.Z)
         ' The factor comes from the first axis with a non-zero ratio. An axis whose direction
         ' component is at most 0.00001 keeps a ratio of 0 and is skipped. Example: base
         ' (0,0,0), direction (1,1,0) and p (3,3,0) give a factor of 3; all axes match, so the
         ' result is True.
-        If settingget1 <> 0 Then
-            var = settingget1
-        ElseIf settingget2 <> 0 Then
-            var = settingget2
-        ElseIf settingget3 <> 0 Then
-            var = settingget3
+        If factorX <> 0 Then
+            factor = factorX
+        ElseIf factorY <> 0 Then
+            factor = factorY
+        ElseIf factorZ <> 0 Then
+            factor = factorZ
         End If
         err = 0.0001
-        If System.Math.Abs(basePoint.X + var * (directionPoint.X - basePoint.X) - p.X) < err And System.Math.Abs(basePoint.Y + var * (directionPoint.Y - basePoint.Y) - p.Y) < err And System.Math.Abs(basePoint.Z + var * (directionPoint.Z - basePoint.Z) - p.Z) < err Then
-            Return var > 0
+        If System.Math.Abs(basePoint.X + factor * (directionPoint.X - basePoint.X) - p.X) < err And System.Math.Abs(basePoint.Y + factor * (directionPoint.Y - basePoint.Y) - p.Y) < err And System.Math.Abs(basePoint.Z + factor * (directionPoint.Z - basePoint.Z) - p.Z) < err Then
+            Return factor > 0
         Else
             Return False
         End If
@@ -908,7 +908,7 @@ Public Class Geo
     ''' boundary tolerance. Empty or single-point input gives False.
     ''' </summary>
     Public Shared Function PointInPolygon2(ByVal points As PointD(), ByVal point As PointD) As Boolean
-        Dim p As Double = point.X
+        Dim testx As Double = point.X
         Dim testy As Double = point.Y
         Dim i As Integer = 0
         Dim c As Integer = 0
@@ -930,7 +930,7 @@ Public Class Geo
             ' The half-open range xmin < X <= xmax means a vertical edge never counts. Where
             ' the outline passes a vertex from one side to the other, a ray through that
             ' vertex is counted for only one of its two edges.
-            If p > xmin AndAlso p <= xmax AndAlso (testy < points(i).Y OrElse testy <= points((i + 1) Mod nvert).Y) Then
+            If testx > xmin AndAlso testx <= xmax AndAlso (testy < points(i).Y OrElse testy <= points((i + 1) Mod nvert).Y) Then
                 Dim dx, dy, tk, c2, y As Double
 
                 dx = points((i + 1) Mod nvert).X - points(i).X
@@ -944,7 +944,7 @@ Public Class Geo
 
                 c2 = points(i).Y - tk * points(i).X
 
-                y = tk * p + c2
+                y = tk * testx + c2
 
                 ' Compares the edge's Y at the test X with the point's Y; a point on or below
                 ' the edge counts as a crossing. Example: for the edge (0,0)-(4,4) and the
@@ -1208,16 +1208,16 @@ Public Class Geo
     ''' </summary>
     Private Shared Function KreuzProduktLaenge(ByVal Ax As Double, ByVal Ay As Double, ByVal Bx As Double, ByVal By As Double, ByVal Cx As Double, ByVal Cy As Double) As Double
         ' Liefert die Laenge des Kreuzprodukts von 2 Vektoren BA und BC.
-        Dim tax As Double
-        Dim tay As Double
-        Dim tbx As Double
-        Dim tby As Double
-        tax = Ax - Bx
-        tay = Ay - By
-        tbx = Cx - Bx
-        tby = Cy - By
+        Dim BAx As Double
+        Dim BAy As Double
+        Dim BCx As Double
+        Dim BCy As Double
+        BAx = Ax - Bx
+        BAy = Ay - By
+        BCx = Cx - Bx
+        BCy = Cy - By
         ' die eigentliche Berechnung
-        Return tax * tby - tay * tbx
+        Return BAx * BCy - BAy * BCx
     End Function
 #End Region
 #Region "Flächeninteraktion"

@@ -152,18 +152,18 @@ Friend Class cIntersectionLayers
         ' Keyed by distance from P0, so crossings come out in order along the edge. A second
         ' crossing at exactly the same distance is dropped.
         Dim temp_list As New SortedDictionary(Of Single, c_sortItem)
-        Dim Pout As Boolean
+        Dim isInPoly As Boolean
         Dim tempsortItemB As c_sortItem
         Dim intersectFounded As Boolean
         Do
             P0 = LayerFacingSlab.Item(i)
             P1 = LayerFacingSlab.Item((i + 1) Mod LayerFacingSlab.Count)
 
-            Pout = polyObj.IsPointInsidePolygon(P0.X, P0.Y)
-            If Pout = False Then
-                Pout = IsPointOnOuterPath(P0, path)
+            isInPoly = polyObj.IsPointInsidePolygon(P0.X, P0.Y)
+            If isInPoly = False Then
+                isInPoly = IsPointOnOuterPath(P0, path)
             End If
-            FaceSlabListe.Add(New cItem() With {.IsInPoly = Pout, .Punkt = P0})
+            FaceSlabListe.Add(New cItem() With {.IsInPoly = isInPoly, .Punkt = P0})
 
 
             temp_list.Clear()
@@ -182,16 +182,16 @@ Friend Class cIntersectionLayers
             Loop Until j >= LayerBaseSlab.Count
 
             If temp_list.Count > 0 Then
-                Dim tempP1 As System.Drawing.PointF = Nothing, tempP2 As System.Drawing.PointF = Nothing, tempPout As Boolean = False
+                Dim tempP1 As System.Drawing.PointF = Nothing, tempP2 As System.Drawing.PointF = Nothing, tempIsInPoly As Boolean = False
                 For Each kvp As KeyValuePair(Of Single, c_sortItem) In temp_list
                     tempP1 = FaceSlabListe(FaceSlabListe.Count - 1).Punkt
                     tempP2 = kvp.Value.Punkt
                     ' When the midpoint between the last recorded point and this crossing lies
                     ' outside the base, that midpoint is inserted marked outside. This makes the
                     ' merge walk leave this list there. For example, (0,0) and (4,2) give (2,1).
-                    tempPout = IsNextPointOnThisPathValide(tempP1, tempP2, polyObj)
-                    If Not tempPout Then
-                        FaceSlabListe.Add(New cItem() With {.IsInPoly = tempPout, .Punkt = New PointF((tempP1.X + tempP2.X) / 2, (tempP1.Y + tempP2.Y) / 2)})
+                    tempIsInPoly = IsNextPointOnThisPathValide(tempP1, tempP2, polyObj)
+                    If Not tempIsInPoly Then
+                        FaceSlabListe.Add(New cItem() With {.IsInPoly = tempIsInPoly, .Punkt = New PointF((tempP1.X + tempP2.X) / 2, (tempP1.Y + tempP2.Y) / 2)})
                         _addpointF += 1
                     End If
                     ' Crossing points are always marked inside.
@@ -206,10 +206,10 @@ Friend Class cIntersectionLayers
 
         ' Duplicates are removed by exact PointF equality, keeping the first occurrence. The list
         ' is refilled in place because the property only exposes the existing instance.
-        Dim xlistOHP As List(Of cItem) = RemoveDoubleItems(FaceSlabListe)
+        Dim distinctItems As List(Of cItem) = RemoveDoubleItems(FaceSlabListe)
         FaceSlabListe.Clear()
-        For i = 0 To xlistOHP.Count - 1
-            FaceSlabListe.Add(xlistOHP.Item(i))
+        For i = 0 To distinctItems.Count - 1
+            FaceSlabListe.Add(distinctItems.Item(i))
         Next
 
     End Sub
@@ -229,17 +229,17 @@ Friend Class cIntersectionLayers
         Dim i As Integer = 0
         Dim j As Integer = 0
         Dim temp_list As New SortedDictionary(Of Single, c_sortItem)
-        Dim Pout As Boolean
+        Dim isInPoly As Boolean
         Dim tempsortItemB As c_sortItem
         Dim intersectFounded As Boolean
         Do
             P0 = LayerBaseSlab.Item(j)
             P1 = LayerBaseSlab.Item((j + 1) Mod LayerBaseSlab.Count)
-            Pout = polyObj.IsPointInsidePolygon(P0.X, P0.Y)
-            If Pout = False Then
-                Pout = IsPointOnOuterPath(P0, path)
+            isInPoly = polyObj.IsPointInsidePolygon(P0.X, P0.Y)
+            If isInPoly = False Then
+                isInPoly = IsPointOnOuterPath(P0, path)
             End If
-            BaseSlabListe.Add(New cItem() With {.IsInPoly = Pout, .Punkt = P0})
+            BaseSlabListe.Add(New cItem() With {.IsInPoly = isInPoly, .Punkt = P0})
 
             temp_list.Clear()
             i = 0
@@ -256,16 +256,16 @@ Friend Class cIntersectionLayers
                 i += 1
             Loop Until i >= LayerFacingSlab.Count
 
-            Dim tempP1 As System.Drawing.PointF = Nothing, tempP2 As System.Drawing.PointF = Nothing, tempPout As Boolean = False
+            Dim tempP1 As System.Drawing.PointF = Nothing, tempP2 As System.Drawing.PointF = Nothing, tempIsInPoly As Boolean = False
             If temp_list.Count > 0 Then
 
                 For Each kvp As KeyValuePair(Of Single, c_sortItem) In temp_list
 
                     tempP1 = BaseSlabListe(BaseSlabListe.Count - 1).Punkt
                     tempP2 = kvp.Value.Punkt
-                    tempPout = IsNextPointOnThisPathValide(tempP1, tempP2, polyObj)
-                    If Not tempPout Then
-                        BaseSlabListe.Add(New cItem() With {.IsInPoly = tempPout, .Punkt = New PointF((tempP1.X + tempP2.X) / 2, (tempP1.Y + tempP2.Y) / 2)})
+                    tempIsInPoly = IsNextPointOnThisPathValide(tempP1, tempP2, polyObj)
+                    If Not tempIsInPoly Then
+                        BaseSlabListe.Add(New cItem() With {.IsInPoly = tempIsInPoly, .Punkt = New PointF((tempP1.X + tempP2.X) / 2, (tempP1.Y + tempP2.Y) / 2)})
                         _addpointB += 1
                     End If
                     BaseSlabListe.Add(New cItem With {.IsInPoly = True, .Punkt = kvp.Value.Punkt})
@@ -276,10 +276,10 @@ Friend Class cIntersectionLayers
         Loop Until j >= LayerBaseSlab.Count
         polyObj.Dispose()
         path.Dispose()
-        Dim xlistOHP As List(Of cItem) = RemoveDoubleItems(BaseSlabListe)
+        Dim distinctItems As List(Of cItem) = RemoveDoubleItems(BaseSlabListe)
         BaseSlabListe.Clear()
-        For i = 0 To xlistOHP.Count - 1
-            BaseSlabListe.Add(xlistOHP.Item(i))
+        For i = 0 To distinctItems.Count - 1
+            BaseSlabListe.Add(distinctItems.Item(i))
         Next
 
     End Sub
@@ -312,16 +312,16 @@ Friend Class cIntersectionLayers
         Dim i As Integer = 0 'Startpunkt
         Dim locList As New List(Of System.Drawing.PointF)
         Dim endReached As Boolean = False
-        Dim tanPoints As Integer = 0
+        Dim insidePoints As Integer = 0
 
         For j = 0 To a_list(0).Count - 1 Step 1
-            If a_list(0).Item(j).IsInPoly Then tanPoints += 1
+            If a_list(0).Item(j).IsInPoly Then insidePoints += 1
         Next
         ' When every facing point is inside, the facing outline is the result. When none is, the
         ' base outline is taken whole.
-        If tanPoints = 0 Or tanPoints = a_list(0).Count Then
+        If insidePoints = 0 Or insidePoints = a_list(0).Count Then
             'kein Schnitt
-            If Not tanPoints = 0 Then
+            If Not insidePoints = 0 Then
                 a_L = 0
             Else
                 a_L = 1

@@ -18,8 +18,8 @@ Friend Class Circle
     End Function
 
     Public Function IsPointOnObject(ByVal point As Vector2D) As Boolean
-        Dim Distance As Vector2D = point - Center
-        Return (Distance.Abs <= Radius)
+        Dim diff As Vector2D = point - Center
+        Return (diff.Abs <= Radius)
     End Function
 
     Public Sub Translate(ByVal delta As Vector2D)
@@ -27,9 +27,9 @@ Friend Class Circle
     End Sub
 
     Public Function IsPointOnLine(ByVal point As Vector2D) As Boolean
-        Dim Distance As Vector2D = point - Center
+        Dim diff As Vector2D = point - Center
         ' True when the point is on the circumference within 1e-9.
-        Return (System.Math.Abs((((Distance.Abs - Radius)))) < 0.000000001)
+        Return (System.Math.Abs((((diff.Abs - Radius)))) < 0.000000001)
     End Function
 End Class
 Friend Class StraightLine
